@@ -157,7 +157,7 @@ Public Class Form1
 
         Dim ee As Integer
         For Each dm As String In System.IO.Directory.GetDirectories(folder)
-            IrnTicCOD = dm.Substring(dm.LastIndexOf("\") + 1, dm.Length - dm.LastIndexOf("\") - 1)
+            IrnTicCOD = System.IO.Path.GetFileName(dm)
             ' Only subfolders named "WZYUO_" plus one more character are scanned. The regex is
             ' case-sensitive, so a lowercase last letter is rejected.
             If IrnTicCOD.Length = 7 And Microsoft.VisualBasic.Strings.Left(IrnTicCOD, 6) = "WZYUO_" Then
@@ -283,7 +283,7 @@ Public Class Form1
 
             Dim IrnTicCOD As String
 
-            IrnTicCOD = fbd.SelectedPath.Substring(fbd.SelectedPath.LastIndexOf("\") + 1, fbd.SelectedPath.Length - fbd.SelectedPath.LastIndexOf("\") - 1)
+            IrnTicCOD = System.IO.Path.GetFileName(fbd.SelectedPath)
 
             If IrnTicCOD <> "DATA" Then
                 'マスタフォルダ（DATAフォルダ）を選択してください
@@ -569,11 +569,19 @@ Public Class Form1
             Exit Sub
         End If
 
+        'DB情報ロード
+        setDbInfo()
+
         'excel
         Dim chk6 As System.Type
         ' GetTypeFromProgID returns Nothing when the Excel ProgID is not registered. The program
         ' only warns and keeps running, but the Excel sheets cannot be checked properly.
-        chk6 = System.Type.GetTypeFromProgID("Excel.Application")
+        Try
+            chk6 = System.Type.GetTypeFromProgID("Excel.Application")
+        Catch ex As NotImplementedException
+            ' No COM activation here: Excel is found the way CreateObject finds it.
+            Try : chk6 = CreateObject("Excel.Application").GetType() : Catch : End Try
+        End Try
         If chk6 Is Nothing Then
             msg = New StringBuilder
             msg.Append("Excelがインストールされていないため、")

@@ -1,4 +1,4 @@
-Module Module1
+Public Module Module1
 
     Public Const MODE As Integer = 1
     ''' <summary>
@@ -1846,12 +1846,12 @@ ERR_HANDLE:
 
             ' COMオブジェクトの参照カウントを解放する
             '（実行していなくてもGCが自動的に解放する）
-            If (excel_worksheet IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheet)
-            If (excel_worksheets IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheets)
-            If (excel_workbook IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbook)
-            If (excel_workbooks IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbooks)
+            If (excel_worksheet IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheet)
+            If (excel_worksheets IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_worksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheets)
+            If (excel_workbook IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbook)
+            If (excel_workbooks IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_workbooks) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbooks)
             ' The application is released last, after every object obtained from it.
-            If (excel_app IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_app)
+            If (excel_app IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_app)
         End Try
 ERR_HANDLE:
         If err_cnt > 0 Then
@@ -2007,11 +2007,11 @@ ERR_HANDLE:
 
             ' COMオブジェクトの参照カウントを解放する
             '（実行していなくてもGCが自動的に解放する）
-            If (excel_worksheet IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheet)
-            If (excel_worksheets IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheets)
-            If (excel_workbook IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbook)
-            If (excel_workbooks IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbooks)
-            If (excel_app IsNot Nothing) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_app)
+            If (excel_worksheet IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_worksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheet)
+            If (excel_worksheets IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_worksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_worksheets)
+            If (excel_workbook IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_workbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbook)
+            If (excel_workbooks IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_workbooks) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_workbooks)
+            If (excel_app IsNot Nothing) AndAlso System.Runtime.InteropServices.Marshal.IsComObject(excel_app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excel_app)
         End Try
 ERR_HANDLE:
         If err_cnt > 0 Then
@@ -2429,7 +2429,7 @@ ERR_HANDLE:
                 End Using 'end Using
 
                 '保存
-                bmp.Save(appPath & "\temporary\kiso" & no & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                bmp.Save(System.IO.Path.Combine(appPath, "temporary", "kiso" & no & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
 
             End Using
 
@@ -2662,7 +2662,7 @@ ERR_HANDLE:
                 End Using 'end Using
 
                 '保存
-                bmp.Save(appPath & "\temporary\odan" & no & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                bmp.Save(System.IO.Path.Combine(appPath, "temporary", "odan" & no & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
 
             End Using 'end Using
 
