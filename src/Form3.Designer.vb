@@ -101,7 +101,8 @@ Partial Class Form3
         '
         'Form3
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 12)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(992, 554)
         Me.Controls.Add(Me.ListView1)
         Me.Controls.Add(Me.TextBox1)

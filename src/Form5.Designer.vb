@@ -42,7 +42,8 @@ Partial Class Form5
         '
         'Form5
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 12)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(312, 76)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Button1)

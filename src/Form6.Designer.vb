@@ -32,6 +32,9 @@ Partial Class Form6
         '
         'Label1
         '
+        Me.Label1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Label1.Location = New System.Drawing.Point(6, 6)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(460, 180)
@@ -39,6 +42,7 @@ Partial Class Form6
         '
         'Button1
         '
+        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.Button1.Location = New System.Drawing.Point(6, 192)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(110, 28)
@@ -47,6 +51,7 @@ Partial Class Form6
         '
         'Button2
         '
+        Me.Button2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.Button2.Location = New System.Drawing.Point(122, 192)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(110, 28)
@@ -55,6 +60,7 @@ Partial Class Form6
         '
         'Button3
         '
+        Me.Button3.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.Button3.Location = New System.Drawing.Point(238, 192)
         Me.Button3.Name = "Button3"
         Me.Button3.Size = New System.Drawing.Size(110, 28)
@@ -63,6 +69,7 @@ Partial Class Form6
         '
         'Button4
         '
+        Me.Button4.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.Button4.Location = New System.Drawing.Point(354, 192)
         Me.Button4.Name = "Button4"
         Me.Button4.Size = New System.Drawing.Size(110, 28)
@@ -71,7 +78,8 @@ Partial Class Form6
         '
         'Form6
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 12)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(472, 226)
         Me.ControlBox = False
         Me.Controls.Add(Me.Label1)
@@ -79,7 +87,9 @@ Partial Class Form6
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button3)
         Me.Controls.Add(Me.Button4)
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide
         Me.Name = "Form6"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "上書き確認"

@@ -150,8 +150,9 @@ Public Class SelGyoumuFrm
             retInfo.Nendo = .SelectedRows(0).Cells(6).Value
         End With
 
-        ' Hiding ends ShowDialog in getGyoumuInfo. The form is not disposed here.
-        Me.Hide()
+        ' Closing ends ShowDialog in getGyoumuInfo; a modal form is not disposed by Close. Under Mono a
+        ' Hide would leave the calling form disabled.
+        Me.Close()
     End Sub
 
     Private Sub DataGridView1_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataGridView1.SelectionChanged
@@ -184,7 +185,7 @@ Public Class SelGyoumuFrm
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         'キャンセル
         retInfo.GyoumuID = -999
-        Me.Hide()
+        Me.Close()
     End Sub
 
 End Class

@@ -19,7 +19,11 @@ Friend Module Ui
                         If Not f.Modal OrElse Not f.Visible Then Continue For
                         If handled.Add(f) Then
                             seen.Add(DialogText(f))
-                            If answer Is Nothing Then f.Close() Else answer(f)
+                            Try
+                                If answer Is Nothing Then f.Close() Else answer(f)
+                            Catch ex As Exception
+                                f.Close()
+                            End Try
                         ElseIf (Date.Now - start).TotalSeconds > 60 Then
                             f.Close()
                         End If
