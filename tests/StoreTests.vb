@@ -43,8 +43,11 @@ Public Class StoreTests
     End Function
 
     ' Checked files of the three kinds, as Form1 and Form2 leave them, then データ格納 in Form3;
-    ' the job is chosen in SelGyoumuFrm and Form6 answered with the given button.
+    ' the job is chosen in SelGyoumuFrm and Form6 answered with the given button. Returns the
+    ' kinds of the dialogs that opened, but Form4 (it stores while it loads, and under Mono it is
+    ' shown by then).
     Private Shared Function Store(ByVal overwrite As String) As List(Of String)
+        Dim opened As New List(Of String)
         KisoCsvNum = 1 : KisoCsv = {Csv("WZ1A2001.csv", "8603040001,利根川水系,利根川",
                                         "12.400,0.000,10.123,10.456,12.000,12.100,1.234,3.456,20150415",
                                         "12.800,400.000,10.323,10.656,12.200,12.300,1.434,3.656,20150315"), ""}
@@ -63,30 +66,29 @@ Public Class StoreTests
         Using f3 As New Form3
             f3.Show()
             Pump()
-            Return WithDialogs(Sub() f3.Button1.PerformClick(),
+            WithDialogs(Sub() f3.Button1.PerformClick(),
                                Sub(d)
+                                   If TypeOf d IsNot Form4 Then opened.Add(TypeName(d))
                                    If TypeOf d Is SelGyoumuFrm Then
                                        Dim grid As DataGridView = DirectCast(d, SelGyoumuFrm).DataGridView1
                                        grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells(0).Value) = Job).Selected = True
                                        DirectCast(d, SelGyoumuFrm).Button1.PerformClick()
                                    ElseIf TypeOf d Is Form6 Then
                                        d.Controls.OfType(Of Button).First(Function(c) c.Text = overwrite).PerformClick()
-                                   ElseIf TypeOf d Is Form4 Then
-                                       ' Form4 stores while it loads; under Mono it is shown by then.
                                    ElseIf TypeOf d Is Form5 Then
                                        DirectCast(d, Form5).Button1.PerformClick()
-                                   Else
+                                   ElseIf TypeOf d IsNot Form4 Then
                                        d.Close()
                                    End If
                                End Sub)
         End Using
+        Return opened
     End Function
 
     <Fact>
     Public Sub StoringInsertsTheRowsOfTheThreeKinds()
         Dim dialogs As List(Of String) = Store("すべていいえ")
-        ' The job choice, Form4 and Form5: no error message.
-        Assert.Equal({"業務選択", getExeTitle(), getExeTitle()}, dialogs)
+        Assert.Equal({"SelGyoumuFrm", "Form5"}, dialogs)
 
         Dim today As String = Date.Today.ToString("yyyy-MM-dd")
         Assert.Equal("12.400,12.6,2015,0,9001," & today & ";temp12.800,13,2014,400,9001," & today,
@@ -105,11 +107,11 @@ Public Class StoreTests
         Sql(DBNAME, Stamp)
 
         Dim dialogs As List(Of String) = Store("すべていいえ")
-        Assert.Equal(1, dialogs.Where(Function(t) t = "上書き確認").Count())
+        Assert.Equal(1, dialogs.Where(Function(t) t = "Form6").Count())
         Assert.Equal("1,1,1,1", Sql(DBNAME, Jobs))
 
         dialogs = Store("すべてはい")
-        Assert.Equal(1, dialogs.Where(Function(t) t = "上書き確認").Count())
+        Assert.Equal(1, dialogs.Where(Function(t) t = "Form6").Count())
         Assert.Equal("9001,9001,9001,9001", Sql(DBNAME, Jobs))
     End Sub
 
