@@ -81,6 +81,8 @@ Public Class StoreTests
                                        d.Close()
                                    End If
                                End Sub)
+            ' Form3 takes clicks again once the dialogs have closed.
+            Assert.True(f3.Enabled)
         End Using
         Return opened
     End Function
