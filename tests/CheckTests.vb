@@ -1,7 +1,6 @@
 ' The five checks, each run through Module1 as Form2 runs it, read back from the log it wrote.
 Public Class CheckTests
 
-    Private Shared ReadOnly Sjis As Text.Encoding = Text.Encoding.GetEncoding(932)
     Private Const NoError As String = " チェックプログラムで検出されるエラーはありません。"
     Private Const Header As String = "8603040001,利根川水系,利根川"
     Private Const OdanHead As String = "12.400,0.000,10.000,10.500,5.000,5.100,{0},8.000,9.000,8.100,9.100,{1},20150415,8603040001,利根川水系,利根川"
@@ -17,24 +16,18 @@ Public Class CheckTests
         f.setKasenList()
     End Sub
 
-    Private Shared Function Csv(ByVal ParamArray lines() As String) As String
-        Dim file As String = Path.Combine(NewFolder(), "WZ1A0001.csv")
-        IO.File.WriteAllLines(file, lines, Sjis)
-        Return file
-    End Function
-
     Private Shared Function Log() As String()
         Return File.ReadAllLines(AppFile("temporary", "temp0.log"), Sjis)
     End Function
 
     Private Shared Function Kiso(ByVal ParamArray rows() As String) As String()
-        KisoCsvNum = 1 : KisoCsv = {Csv(rows), ""}
+        KisoCsvNum = 1 : KisoCsv = {Csv("WZ1A0001.csv", rows), ""}
         Module1.Kiso(0)
         Return Log()
     End Function
 
     Private Shared Function Odan(ByVal ParamArray rows() As String) As String()
-        OdanCsvNum = 1 : OdanCsv = {Csv(rows), ""}
+        OdanCsvNum = 1 : OdanCsv = {Csv("WZ1A0001.csv", rows), ""}
         Module1.odan_c(0)
         Return Log()
     End Function
@@ -66,7 +59,7 @@ Public Class CheckTests
     <Fact>
     Public Sub StructureFileChecksBankSideAndNameLength()
         KozoCsvNum = 1
-        KozoCsv = {Csv("8603040001,利根川水系,利根川,中央",
+        KozoCsv = {Csv("WZ1A0001.csv", "8603040001,利根川水系,利根川,中央",
                        "12.400,10.000,水門,15.000,20150415",
                        "12.600,10.000," & New String("門"c, 21) & ",15.000,20150415"), ""}
         Module1.Kozo(0)
@@ -122,7 +115,7 @@ Public Class CheckTests
         Assert.Equal({NoError}, run(AppFile("data", good)))
         Assert.False(ErrExist)
         Assert.Equal({badLine}, run(AppFile("data", bad)))
-        Assert.Equal({"Sheet1にデータがありません。"}, run(Csv("no workbook")))
+        Assert.Equal({"Sheet1にデータがありません。"}, run(Csv("WZ1A0001.csv", "no workbook")))
         Assert.True(ErrExist)
     End Sub
 

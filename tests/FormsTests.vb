@@ -11,15 +11,15 @@ Public Class FormsTests
             Assert.True(f.Visible)
         End Using
 
-        Dim kasen() As String = File.ReadAllLines(AppFile("kasen.csv"), Text.Encoding.GetEncoding(932))
+        Dim kasen() As String = File.ReadAllLines(AppFile("kasen.csv"), Sjis)
         Assert.Equal(kasen.Length, ConfKsnTB.Count)
         Assert.Equal(kasen.Last().Split(","c)(0), ConfKsnTB.Last().id)
         Assert.Equal(CDbl(kasen.Last().Split(","c)(3)), ConfKsnTB.Last().maxDist)
-        Assert.Equal(File.ReadAllLines(AppFile("suikei.csv"), Text.Encoding.GetEncoding(932)).Length, ConfSuikTB.Count)
-        Dim kasenlist() As String = File.ReadAllLines(AppFile("kasenlist.csv"), Text.Encoding.GetEncoding(932))
+        Assert.Equal(File.ReadAllLines(AppFile("suikei.csv"), Sjis).Length, ConfSuikTB.Count)
+        Dim kasenlist() As String = File.ReadAllLines(AppFile("kasenlist.csv"), Sjis)
         Assert.Equal(kasenlist.Length, KasenNameList.Count)
         Assert.Equal(kasenlist(0).Split(","c).Skip(2).ToArray(), KasenNameList(0).names.ToArray())
-        Assert.Equal(File.ReadAllLines(AppFile("config.txt"), Text.Encoding.GetEncoding(932)), {DBSERVER, DBPORT, DBID, DBPASS, DBNAME, DBENC})
+        Assert.Equal(File.ReadAllLines(AppFile("config.txt"), Sjis), {DBSERVER, DBPORT, DBID, DBPASS, DBNAME, DBENC})
         Assert.True(Directory.Exists(AppFile("temporary")))
     End Sub
 

@@ -36,12 +36,6 @@ Public Class StoreTests
         End Using
     End Function
 
-    Private Shared Function Csv(ByVal name As String, ByVal ParamArray lines() As String) As String
-        Dim file As String = Path.Combine(NewFolder(), name)
-        IO.File.WriteAllLines(file, lines, Text.Encoding.GetEncoding(932))
-        Return file
-    End Function
-
     ' Checked files of the three kinds, as Form1 and Form2 leave them, then データ格納 in Form3;
     ' the job is chosen in SelGyoumuFrm and Form6 answered with the given button. Returns the
     ' kinds of the dialogs that opened, but Form4 (it stores while it loads, and under Mono it is

@@ -58,6 +58,15 @@ Friend Module Ui
         Return Path.Combine({Application.StartupPath}.Concat(names).ToArray())
     End Function
 
+    Friend ReadOnly Sjis As Text.Encoding = Text.Encoding.GetEncoding(932)
+
+    ' A Shift_JIS file of the given lines, in a new folder.
+    Function Csv(ByVal name As String, ByVal ParamArray lines() As String) As String
+        Dim file As String = Path.Combine(NewFolder(), name)
+        IO.File.WriteAllLines(file, lines, Sjis)
+        Return file
+    End Function
+
     Function NewFolder(ByVal ParamArray names() As String) As String
         Dim dir As String = Path.Combine({Path.GetTempPath(), "juodan-test", Guid.NewGuid().ToString("N")}.Concat(names).ToArray())
         Directory.CreateDirectory(dir)
