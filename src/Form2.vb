@@ -2,7 +2,7 @@ Public Class Form2
 
     Private canceled As Boolean = False
 
-    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub Form2_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle
         Me.ControlBox = Not Me.ControlBox
         Me.Text = getExeTitle()

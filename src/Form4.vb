@@ -661,7 +661,7 @@ Public Class Form4
                                 End Select
                                 query.Append(numLiteral(OudanDat.id))
                                 query.Append(",")
-                                If OudanDat.sokuryo_date = "" Then
+                                If OudanDat.sokuryo_date = "null" Then
                                     query.Append("null")
                                 Else
                                     If (CType(OudanDat.sokuryo_date.Substring(4, 2), Integer) < 4) Then
@@ -851,7 +851,7 @@ Public Class Form4
                                 End Select
 
 
-                                query.Append("where ksn_id = ")
+                                query.Append(" where ksn_id = ")
                                 query.Append(numLiteral(OudanDat.id))
                                 If OudanDat.sokuryo_date = "null" Then
                                     query.Append(" and year is null ")
@@ -1142,11 +1142,10 @@ Public Class Form4
                 getMarkName(JKozoDat(JKozoNum).id, JKozoDat(JKozoNum).mark, JKozoDat(JKozoNum).mark_name, KubunFromCsv, 1)
 
                 '測量年の長さが8桁になるまで末尾に「99」を加える
-                Do While Not JKozoDat(JKozoNum).sokuryo_date.Length = 8
+                Do While JKozoDat(JKozoNum).sokuryo_date.Length < 8 And JKozoDat(JKozoNum).sokuryo_date <> "null"
                     ' Pads a partial date with "99". "2015" becomes "20159999", and its month 99
                     ' keeps the fiscal year at 2015. "201503" becomes "20150399" and falls into
-                    ' 2014. The loop ends only when the length reaches exactly 8, so the text must
-                    ' have an even length of at most 8.
+                    ' 2014. Text of 8 characters or more, and "null", is left as it is.
                     JKozoDat(JKozoNum).sokuryo_date += "99"
                 Loop
 
@@ -1213,9 +1212,8 @@ Public Class Form4
                 getMarkName(JKisoDat(JKisoNum).id, JKisoDat(JKisoNum).mark, JKisoDat(JKisoNum).mark_name, kubunFromCsv, 1)
 
                 '測量年の長さが8桁になるまで末尾に「99」を加える
-                Do While Not JKisoDat(JKisoNum).sokuryo_date.Length = 8
-                    ' Same padding as for structures. "2015" becomes "20159999", and the text must
-                    ' have an even length of at most 8.
+                Do While JKisoDat(JKisoNum).sokuryo_date.Length < 8 And JKisoDat(JKisoNum).sokuryo_date <> "null"
+                    ' Same padding as for structures. "2015" becomes "20159999", and "null" stays.
                     JKisoDat(JKisoNum).sokuryo_date += "99"
                 Loop
 
@@ -1277,9 +1275,8 @@ Public Class Form4
             getMarkName(OudanDat.id, OudanDat.mark, OudanDat.mark_name, OudanDat.bunpa, 2)
 
             '測量年の長さが8桁になるまで末尾に「99」を加える
-            Do While Not OudanDat.sokuryo_date.Length = 8
-                ' Same 8-character padding as the other readers. The text must have an even length
-                ' of at most 8.
+            Do While OudanDat.sokuryo_date.Length < 8 And OudanDat.sokuryo_date <> "null"
+                ' Same 8-character padding as the other readers, and "null" stays.
                 OudanDat.sokuryo_date += "99"
             Loop
 
@@ -1459,7 +1456,7 @@ Public Class Form4
             HitDistNum = 0
 
             ' dName must parse as a number at this point. Otherwise the conversion throws to the
-            ' outer handler and dist, dName and bunpa are left unchanged.
+            ' outer handler, which shows it and hands it on so that the load rolls back.
             stsFrom = CType(dName, Double) + hosei - 0.0001
             stsTo = CType(dName, Double) + hosei + 0.0001
             Connection.Open()
@@ -1594,9 +1591,11 @@ Public Class Form4
                         dist = HitDistData(1).dist
                         bunpa = HitDistData(1).bunpa
                     End If
+                    ' A kyorihyo row with no bunpa is listed as "空欄です"; the SQL writes it as NULL.
+                    If bunpa = "空欄です" Then bunpa = "null"
 
                 Catch ex As Exception
-
+                    Throw
                 Finally
                     'ロールバックする
                     tran.Rollback()
@@ -1605,8 +1604,10 @@ Public Class Form4
             End Using
         Catch ex As NpgsqlException
             MsgBox(ex.Message.ToString & vbCrLf & sql.ToString, MsgBoxStyle.Information, "Pgsqlエラー")
+            Throw
         Catch ex As Exception
             MsgBox(ex.Message.ToString & vbCrLf & sql.ToString, MsgBoxStyle.Information, "エラー")
+            Throw
         Finally
             ' The connection is disposed on every path, including when opening it failed.
             If Not Connection Is Nothing Then Connection.Dispose()

@@ -50,6 +50,38 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub CheckShowsItsProgressAndCanBeCancelled()
+        Dim wz As String = NewFolder("DATA", "WZYUO_1")
+        Dim points As IEnumerable(Of String) = Enumerable.Range(0, 300).Select(Function(p) p + 1 & "," & p.ToString("0.000") & ",5.000")
+        For k As Integer = 1 To 50
+            File.WriteAllLines(Path.Combine(wz, "WZ1A4" & k.ToString("000") & ".csv"),
+                               {"12.400,0.000,10.000,10.500,5.000,5.100,300,8.000,9.000,8.100,9.100,0,20150415,8603040001,利根川水系,利根川"}.Concat(points), Sjis)
+        Next
+
+        Using f As New Form1
+            f.Show()
+            WithDialogs(Sub() f.TextBox1.Text = Path.GetDirectoryName(wz))
+            Dim opened As New List(Of String)
+            Dim painted As Boolean = False
+            WithDialogs(Sub() f.Button3.PerformClick(),
+                        Sub(d)
+                            opened.Add(TypeName(d))
+                            If TypeOf d Is Form2 Then
+                                AddHandler d.Paint, Sub() painted = True
+                                d.Refresh()
+                                DirectCast(d, Form2).Button1.PerformClick()
+                            Else
+                                d.Close()
+                            End If
+                        End Sub)
+            ' Form2 paints its progress while it checks, and キャンセル stops it before the results.
+            Assert.True(painted)
+            Assert.Equal({"Form2"}, opened)
+            Assert.True(f.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ResultsListEachFileWithItsFlag()
         KisoCsvNum = 1 : KisoCsv = {"kiso.csv", ""} : KisoCsvErr = {True, False}
         KozoCsvNum = 1 : KozoCsv = {"kozo.csv", ""} : KozoCsvErr = {False, False}

@@ -37,23 +37,26 @@ Public Class StoreTests
     End Function
 
     ' Checked files of the three kinds, as Form1 and Form2 leave them, then データ格納 in Form3;
-    ' the job is chosen in SelGyoumuFrm and Form6 answered with the given button. Returns the
-    ' kinds of the dialogs that opened, but Form4 (it stores while it loads, and under Mono it is
-    ' shown by then).
-    Private Shared Function Store(ByVal overwrite As String) As List(Of String)
+    ' the job is chosen in SelGyoumuFrm and Form6 answered with the given button. The second
+    ' base row and the second cross-section have the given survey date. Returns the kinds of the dialogs that opened, but Form4
+    ' (it stores while it loads, and under Mono it is shown by then).
+    Private Shared Function Store(ByVal overwrite As String, Optional ByVal lastDate As String = "20150315") As List(Of String)
         Dim opened As New List(Of String)
         KisoCsvNum = 1 : KisoCsv = {Csv("WZ1A2001.csv", "8603040001,利根川水系,利根川",
                                         "12.400,0.000,10.123,10.456,12.000,12.100,1.234,3.456,20150415",
-                                        "12.800,400.000,10.323,10.656,12.200,12.300,1.434,3.656,20150315"), ""}
+                                        "12.800,400.000,10.323,10.656,12.200,12.300,1.434,3.656," & lastDate), ""}
         KozoCsvNum = 1 : KozoCsv = {Csv("WZ1A2002.csv", "8603040001,利根川水系,利根川,右岸", "12.400,10.000,水門,15.000,2015"), ""}
         JudanXlsNum = 0 : OdanXlsNum = 0
-        OdanCsvNum = 1 : OdanCsv = {Csv("WZ1A4001.csv",
+        OdanCsvNum = 2 : OdanCsv = {Csv("WZ1A4001.csv",
                                         "12.400,0.000,10.000,10.500,5.000,5.100,2,8.000,9.000,8.100,9.100,1,20150415,8603040001,利根川水系,利根川",
-                                        "1,0.000,10.000", "2,50.000,2.000", "橋,5.000,3"), ""}
-        KisoCsvErr = {False, False} : KozoCsvErr = {False, False} : OdanCsvErr = {False, False}
+                                        "1,0.000,10.000", "2,50.000,2.000", "橋,5.000,3"),
+                                    Csv("WZ1A4002.csv",
+                                        "13.000,0.000,10.000,10.500,5.000,5.100,2,8.000,9.000,8.100,9.100,4," & lastDate & ",8603040001,利根川水系,利根川",
+                                        "1,0.000,10.000", "2,50.000,2.000", "1.000,2.000,0.500,30.000,2"), ""}
+        KisoCsvErr = {False, False} : KozoCsvErr = {False, False} : OdanCsvErr = {False, False, False}
         ErrExist = False
         Directory.CreateDirectory(AppFile("temporary"))
-        For i As Integer = 0 To 2
+        For i As Integer = 0 To 3
             File.WriteAllText(AppFile("temporary", "temp" & i & ".log"), "")
         Next
 
@@ -92,7 +95,7 @@ Public Class StoreTests
         Assert.Equal("12.400,12.6,2015,R,水門,15,20159999,9001",
                      Sql(DBNAME, "SELECT concat_ws(',', kyori_name, kyori, year, kubun, kozo_name, hyoko, sokuryo_date, gyomu_no) FROM judan_kozo2 WHERE ksn_id = 8603040001"))
         Assert.Equal("12.6,0,2,1,1,0.000,10.000,2,50.000,2.000,橋,5,3",
-                     Sql(DBNAME, "SELECT concat_ws(',', kyori, bunpa, sokuten_su, kozo_flag, sokuten_xy, kozo_name, toei_haba, kyokyaku_su) FROM odan2 WHERE ksn_id = 8603040001"))
+                     Sql(DBNAME, "SELECT concat_ws(',', kyori, bunpa, sokuten_su, kozo_flag, sokuten_xy, kozo_name, toei_haba, kyokyaku_su) FROM odan2 WHERE ksn_id = 8603040001 AND kozo_flag = 1"))
     End Sub
 
     <Fact>
@@ -104,17 +107,31 @@ Public Class StoreTests
 
         Dim dialogs As List(Of String) = Store("すべていいえ")
         Assert.Equal(1, dialogs.Where(Function(t) t = "Form6").Count())
-        Assert.Equal("1,1,1,1", Sql(DBNAME, Jobs))
+        Assert.Equal("1,1,1,1,1", Sql(DBNAME, Jobs))
 
         dialogs = Store("すべてはい")
         Assert.Equal(1, dialogs.Where(Function(t) t = "Form6").Count())
-        Assert.Equal("9001,9001,9001,9001", Sql(DBNAME, Jobs))
+        ' The cross-section of structure type 4 is overwritten too.
+        Assert.Equal("9001,9001,9001,9001,9001", Sql(DBNAME, Jobs))
+    End Sub
+
+    <Fact>
+    Public Sub SurveyDateOfNullOrWithSeparators()
+        ' A date with separators cannot be padded to 8 characters: the load rolls back with its message.
+        Assert.Equal({"SelGyoumuFrm", "MessageBoxForm", "Form5"}, Store("すべていいえ", "2015/03/15"))
+        Assert.Equal(0L, Sql(DBNAME, "SELECT count(*) FROM judan_kiso2 WHERE ksn_id = 8603040001"))
+
+        ' "null" stays as it is and is stored as NULL.
+        Assert.Equal({"SelGyoumuFrm", "Form5"}, Store("すべていいえ", "null"))
+        Assert.Equal(2L, Sql(DBNAME, "SELECT (SELECT count(*) FROM judan_kiso2 WHERE ksn_id = 8603040001 AND year IS NULL AND sokuryo_date IS NULL) +" &
+                                     " (SELECT count(*) FROM odan2 WHERE ksn_id = 8603040001 AND year IS NULL AND sokuryo_date IS NULL)"))
     End Sub
 
     <Fact>
     Public Sub MarkerSearchWithNoHitOneHitAndSeveralHits()
         Sql(DBNAME, "INSERT INTO kyorihyo VALUES (8603040001, '試験整備局', '試験事務所', '国', '利根川', '14.2k', 14.2, 0), (8603040001, '試験整備局', '試験事務所', '県', '利根川', '14.2k', 14.2, 0)," &
-                    "(8603040001, '試験整備局', '試験事務所', '国', '利根川', '16.2k', 16.2, 0), (8603040001, '試験整備局', '試験事務所', '国', '利根川', '16.2k', 16.2, 1);")
+                    "(8603040001, '試験整備局', '試験事務所', '国', '利根川', '16.2k', 16.2, 0), (8603040001, '試験整備局', '試験事務所', '国', '利根川', '16.2k', 16.2, 1)," &
+                    "(8603040001, '試験整備局', '試験事務所', '国', '利根川', '18.2k', 18.2, NULL), (8603040001, NULL, '試験事務所', '国', '利根川', '22.2k', 22.2, 0);")
         Dim dist As String = "", name As String, bunpa As String = ""
         Using f4 As New Form4
             name = "20.000"
@@ -139,6 +156,15 @@ Public Class StoreTests
                             End Sub)
             Assert.Equal({"距離標選択"}, dialogs)
             Assert.Equal({"16.200", "1"}, {dist, bunpa})
+
+            ' A marker with no bunpa gives "null", which the SQL writes as NULL.
+            name = "18.000"
+            f4.getMarkName(River, dist, name, bunpa, 2)
+            Assert.Equal({"18.200", "null"}, {dist, bunpa})
+
+            ' A hit that cannot be read is shown and handed on, so that the load rolls back.
+            name = "22.000"
+            Assert.Throws(Of InvalidCastException)(Sub() WithDialogs(Sub() f4.getMarkName(River, dist, name, bunpa, 2)))
         End Using
     End Sub
 
