@@ -144,8 +144,8 @@ Public Class Form1
     '対象ファイル一覧取得
     Public Sub GetTargetFiles(ByVal folder As String)
 
-        Dim IrnTicCOD As String
-        Dim ChekFiles As New List(Of String)
+        Dim folderName As String
+        Dim checkFolders As New List(Of String)
 
         '選択されたフォルダの存在を確認する  
         If System.IO.Directory.Exists(folder) = False Then
@@ -153,31 +153,31 @@ Public Class Form1
             Exit Sub
         End If
 
-        ChekFiles.Clear()
+        checkFolders.Clear()
 
         Dim ee As Integer
         For Each dm As String In System.IO.Directory.GetDirectories(folder)
-            IrnTicCOD = System.IO.Path.GetFileName(dm)
+            folderName = System.IO.Path.GetFileName(dm)
             ' Only subfolders named "WZYUO_" plus one more character are scanned. The regex is
             ' case-sensitive, so a lowercase last letter is rejected.
-            If IrnTicCOD.Length = 7 And Microsoft.VisualBasic.Strings.Left(IrnTicCOD, 6) = "WZYUO_" Then
-                If System.Text.RegularExpressions.Regex.IsMatch(Microsoft.VisualBasic.Strings.Right(IrnTicCOD, 1), "[0-9A-Z]") = True Then
-                    ChekFiles.Add(dm)
+            If folderName.Length = 7 And Microsoft.VisualBasic.Strings.Left(folderName, 6) = "WZYUO_" Then
+                If System.Text.RegularExpressions.Regex.IsMatch(Microsoft.VisualBasic.Strings.Right(folderName, 1), "[0-9A-Z]") = True Then
+                    checkFolders.Add(dm)
                 End If
             End If
         Next
 
-        For ee = 0 To ChekFiles.Count - 1
+        For ee = 0 To checkFolders.Count - 1
             'csvファイル
-            For Each prportyList As String In System.IO.Directory.GetFiles(ChekFiles.Item(ee), "*.csv")
+            For Each filePath As String In System.IO.Directory.GetFiles(checkFolders.Item(ee), "*.csv")
                 ' The subfolder's last character is passed along so that addList can match it
                 ' against each file name.
-                addList(prportyList, Microsoft.VisualBasic.Strings.Right(ChekFiles.Item(ee), 1))
+                addList(filePath, Microsoft.VisualBasic.Strings.Right(checkFolders.Item(ee), 1))
             Next
 
             'xlsファイル
-            For Each prportyList As String In System.IO.Directory.GetFiles(ChekFiles.Item(ee), "*.xls")
-                addList(prportyList, Microsoft.VisualBasic.Strings.Right(ChekFiles.Item(ee), 1))
+            For Each filePath As String In System.IO.Directory.GetFiles(checkFolders.Item(ee), "*.xls")
+                addList(filePath, Microsoft.VisualBasic.Strings.Right(checkFolders.Item(ee), 1))
             Next
         Next
 
@@ -281,11 +281,11 @@ Public Class Form1
         If fbd.ShowDialog(Me) = DialogResult.OK Then
 
 
-            Dim IrnTicCOD As String
+            Dim folderName As String
 
-            IrnTicCOD = System.IO.Path.GetFileName(fbd.SelectedPath)
+            folderName = System.IO.Path.GetFileName(fbd.SelectedPath)
 
-            If IrnTicCOD <> "DATA" Then
+            If folderName <> "DATA" Then
                 'マスタフォルダ（DATAフォルダ）を選択してください
                 MessageBox.Show("フォルダ名が 「DATA」 のフォルダを指定してください", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
