@@ -8,7 +8,7 @@ Public Module Module1
     ''' </summary>
     Public Const LOGLIMIT As Integer = 9999
 
-#Region "定数($ゲットロギング)"
+#Region "定数"
 
     ''' <summary>
     ''' These are the elevation bounds used by checkZ; a value equal to a bound passes.
@@ -175,11 +175,11 @@ Public Module Module1
         ' Zkessoku(1..6) record which height columns had blanks that Check_level accepts; slot 0
         ' is unused. Once set, a flag stays set for the rest of the file.
         Dim Zkessoku(6) As Boolean
-        Dim gyoniSkName As String
-        Dim gyoniKsnName As String
+        Dim gSkName As String
+        Dim gKsnName As String
 
-        gyoniSkName = ""
-        gyoniKsnName = ""
+        gSkName = ""
+        gKsnName = ""
 
         line_cnt = 0
         str_cnt = 0
@@ -212,7 +212,7 @@ Public Module Module1
 
                     'ヘッダ行チェック
                     '河川コードから河川名検索
-                    checkKisoHeader(lineDat, line_cnt, err_log, str_cnt, gyoniSkName, gyoniKsnName)
+                    checkKisoHeader(lineDat, line_cnt, err_log, str_cnt, gSkName, gKsnName)
 
 
                     Do While sr.Peek() <> -1
@@ -269,7 +269,7 @@ Public Module Module1
         outputLog(csvIndex, err_log, str_cnt)
 
         '図化
-        pictKiso(csvIndex, line_cnt - 1, kisoDT, Zkessoku, gyoniSkName, gyoniKsnName)
+        pictKiso(csvIndex, line_cnt - 1, kisoDT, Zkessoku, gSkName, gKsnName)
 
     End Sub
 
@@ -434,8 +434,8 @@ Public Module Module1
         Dim err_log(10100) As String
         Dim str_cnt As Integer
         Dim sr As System.IO.StreamReader
-        Dim Zes As String
-        Dim EstGyo As Integer
+        Dim Zkozo_flag As String
+        Dim Zsokuten_suu As Integer
         Dim Zahyo_suu As Integer
         Dim xy_flag As New List(Of String)
         Dim xy_x As New List(Of String)
@@ -472,8 +472,8 @@ Public Module Module1
                     '行数加算
                     line_cnt = line_cnt + 1
 
-                    ' The header checks trim csvDat fields in place, so Zes and EstGyo below read
-                    ' trimmed text.
+                    ' The header checks trim csvDat fields in place, so Zkozo_flag and Zsokuten_suu
+                    ' below read trimmed text.
                     checkOdan_c_head(csvDat, line_cnt, err_log, str_cnt, corrHead)
 
                     ' corrHead is False when the header is too short, or its point count or
@@ -490,12 +490,12 @@ Public Module Module1
                     Zfin = False
                     ' These conversions are safe here: checkFlag limited field 11 to 0..4, and
                     ' checkInt made field 6 a whole number.
-                    Zes = csvDat(11)
-                    EstGyo = csvDat(6)
+                    Zkozo_flag = csvDat(11)
+                    Zsokuten_suu = csvDat(6)
 
 
-                    ' Exactly EstGyo lines are taken as coordinates, whatever they contain.
-                    For Zahyo_suu = 1 To EstGyo
+                    ' Exactly Zsokuten_suu lines are taken as coordinates, whatever they contain.
+                    For Zahyo_suu = 1 To Zsokuten_suu
 
                         ' The file ended early. Zfin set below skips the structure line check.
                         If sr.Peek() = -1 Then
@@ -515,7 +515,7 @@ Public Module Module1
                         '作図用にデータ格納
                         If (csvDat.Length >= 3) Then
                             ' Rows with fewer than three fields are logged but not plotted, so the
-                            ' graph can have fewer points than EstGyo.
+                            ' graph can have fewer points than Zsokuten_suu.
                             xy_flag.Add(csvDat(0))
                             xy_x.Add(csvDat(1))
                             xy_y.Add(csvDat(2))
@@ -532,7 +532,7 @@ Public Module Module1
                     If (Zfin = False) Then
                         '河川構造物チェック
 
-                        If CInt(Zes) <> 0 Then
+                        If CInt(Zkozo_flag) <> 0 Then
                             ' The structure line is the one right after the last coordinate line.
                             ' line_cnt + 1 names it because it was never read.
                             If (sr.Peek() = -1) Then
@@ -545,7 +545,7 @@ Public Module Module1
                                 csvDat = Znext_Line.Split(",")
                                 line_cnt = line_cnt + 1
 
-                                checkOdan_kozobutu(csvDat, line_cnt, err_log, str_cnt, Zes)
+                                checkOdan_kozobutu(csvDat, line_cnt, err_log, str_cnt, Zkozo_flag)
                             End If
                         End If
 
