@@ -625,7 +625,7 @@ ERR_HANDLE:
 
         ' The flow distance may be blank only at level 1.
         If Not (Check_level = 1 And value(1).Trim = "") Then
-            If CheckDbl(value(1)) = False Then
+            If checkDbl(value(1)) = False Then
                 err_cnt = err_cnt + 1
                 err_str(err_cnt) = " <" + idx + "行目>" + "　[流心間距離]の数値に誤りがあります。"
             End If
@@ -634,7 +634,7 @@ ERR_HANDLE:
         '左岸杭高チェック
         If Check_level = 1 And value(2).Trim = "" Then
             ' A blank stake height is accepted at levels 1, 2, 5 and 6. At levels 3 and 4 it
-            ' reaches CheckDbl and fails.
+            ' reaches checkDbl and fails.
             kessoku(1) = True
         ElseIf Check_level = 2 And value(2).Trim = "" Then
             kessoku(1) = True
@@ -642,7 +642,7 @@ ERR_HANDLE:
             kessoku(1) = True
         ElseIf Check_level = 6 And value(2).Trim = "" Then
             kessoku(1) = True
-        ElseIf CheckDbl(value(2)) = False Then
+        ElseIf checkDbl(value(2)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[左岸杭高]の数値に誤りがあります。"
         Else
@@ -666,7 +666,7 @@ ERR_HANDLE:
             kessoku(2) = True
         ElseIf Check_level = 6 And value(3).Trim = "" Then
             kessoku(2) = True
-        ElseIf CheckDbl(value(3)) = False Then
+        ElseIf checkDbl(value(3)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[右岸杭高]の数値に誤りがあります。"
         Else
@@ -686,7 +686,7 @@ ERR_HANDLE:
         If Not (Check_level = 3) And value(4).Trim = "" Then
             ' Levee heights may be blank at every level except 3.
             kessoku(3) = True
-        ElseIf CheckDbl(value(4)) = False Then
+        ElseIf checkDbl(value(4)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[左岸堤防高]の数値に誤りがあります。"
         Else
@@ -704,7 +704,7 @@ ERR_HANDLE:
         '右岸堤防高さチェック
         If Not (Check_level = 3) And value(5).Trim = "" Then
             kessoku(4) = True
-        ElseIf CheckDbl(value(5)) = False Then
+        ElseIf checkDbl(value(5)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[右岸堤防高]の数値に誤りがあります。"
         Else
@@ -730,7 +730,7 @@ ERR_HANDLE:
             kessoku(5) = True
         ElseIf Check_level = 6 And value(6).Trim = "" Then
             kessoku(5) = True
-        ElseIf CheckDbl(value(6)) = False Then
+        ElseIf checkDbl(value(6)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[最深河床高]の数値に誤りがあります。"
         Else
@@ -754,7 +754,7 @@ ERR_HANDLE:
             kessoku(6) = True
         ElseIf Check_level = 6 And value(7).Trim = "" Then
             kessoku(6) = True
-        ElseIf CheckDbl(value(7)) = False Then
+        ElseIf checkDbl(value(7)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[平均河床高]の数値に誤りがあります。"
         Else
@@ -856,7 +856,7 @@ ERR_HANDLE:
 
         ' The flow distance may be blank only at level 1.
         If Check_level = 1 And value(1).Trim = "" Then
-        ElseIf CheckDbl(value(1)) = False Then
+        ElseIf checkDbl(value(1)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[流心間距離]の数値に誤りがあります。"
         End If
@@ -882,7 +882,7 @@ ERR_HANDLE:
         ElseIf Check_level = 5 And value(2).Trim = "-9999.000" Then
         ElseIf Check_level = 6 And value(2).Trim = "" Then
         ElseIf Check_level = 6 And value(2).Trim = "-9999.000" Then
-        ElseIf Not CheckDbl(value(2)) Then
+        ElseIf Not checkDbl(value(2)) Then
             ' The empty branches above are the accepted missing values. Blank is accepted at
             ' levels 1, 2, 5 and 6, and at level 4 with a structure. -9999.000 is accepted at
             ' levels 2, 5 and 6, and must match exactly after trimming.
@@ -909,7 +909,7 @@ ERR_HANDLE:
         ElseIf Check_level = 5 And value(3).Trim = "-9999.000" Then
         ElseIf Check_level = 6 And value(3).Trim = "" Then
         ElseIf Check_level = 6 And value(3).Trim = "-9999.000" Then
-        ElseIf Not CheckDbl(value(3)) Then
+        ElseIf Not checkDbl(value(3)) Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[右岸距離杭高]の数値に誤りがあります。"
         Else
@@ -927,9 +927,9 @@ ERR_HANDLE:
         '左岸水際杭高
         If Not Check_level = 3 And value(4).Trim = "" Then
         ElseIf value(4) = "" Then
-        ElseIf CheckDbl(value(4)) = False Then
+        ElseIf checkDbl(value(4)) = False Then
             ' A blank passes at levels other than 3. At level 3 the untrimmed test before this
-            ' lets an empty field pass, but a field of spaces reaches CheckDbl and fails.
+            ' lets an empty field pass, but a field of spaces reaches checkDbl and fails.
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[左岸水際杭高]の数値に誤りがあります。"
         Else
@@ -946,7 +946,7 @@ ERR_HANDLE:
         '右岸水際杭高
         If Not Check_level = 3 And value(5).Trim = "" Then
         ElseIf value(5) = "" Then
-        ElseIf CheckDbl(value(5)) = False Then
+        ElseIf checkDbl(value(5)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[右岸水際杭高]の数値に誤りがあります。"
         Else
@@ -971,7 +971,7 @@ ERR_HANDLE:
         '左岸堤防法尻
 
         If Not Check_level = 3 And value(7).Trim = "" Then
-        ElseIf CheckDbl(value(7)) = False Then
+        ElseIf checkDbl(value(7)) = False Then
             ' The levee toe may be blank at every level except 3.
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[左岸堤防法尻]の数値に誤りがあります。"
@@ -993,7 +993,7 @@ ERR_HANDLE:
         ElseIf Check_level = 5 And value(8).Trim = "" Then
         ElseIf Check_level = 6 And value(8).Trim = "" Then
         ElseIf Check_level = 4 And keyo <> 0 And value(8).Trim = "" Then
-        ElseIf Not CheckDbl(value(8)) Then
+        ElseIf Not checkDbl(value(8)) Then
             ' Inland averages follow the stake-height blanks but have no -9999.000 placeholder.
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[左岸堤内地平均]の数値に誤りがあります。"
@@ -1011,7 +1011,7 @@ ERR_HANDLE:
         '右岸堤防法尻
 
         If Not Check_level = 3 And value(9).Trim = "" Then
-        ElseIf CheckDbl(value(9)) = False Then
+        ElseIf checkDbl(value(9)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[右岸堤防法尻]の数値に誤りがあります。"
         Else
@@ -1153,13 +1153,13 @@ ERR_HANDLE:
         End If
 
         '距離(x)
-        If CheckDbl(value(1)) = False Then
+        If checkDbl(value(1)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[距離(x)]の数値に誤りがあります。"
         End If
 
         '高さ(y)
-        If CheckDbl(value(2)) = False Then
+        If checkDbl(value(2)) = False Then
             err_cnt = err_cnt + 1
             err_str(err_cnt) = " <" + idx + "行目>" + "　[高さ(y)]の数値に誤りがあります。"
         Else
@@ -1429,7 +1429,7 @@ ERR_HANDLE:
         Try
             ' The layout tests above still let "1.2.345" through, because its point at position 4
             ' is in the right place. This parse rejects it.
-            Dim debug As Double = Double.Parse(value)
+            Double.Parse(value)
         Catch ex As Exception
             ret = False
             Return ret
@@ -1505,7 +1505,7 @@ ERR_HANDLE:
         End If
 
         Try
-            Dim debug As Double = Double.Parse(value)
+            Double.Parse(value)
         Catch ex As Exception
             ret = False
             Return ret
@@ -1555,7 +1555,7 @@ ERR_HANDLE:
 
         '値が数値にしておけばよい。
         Try
-            Dim debug As Double = Double.Parse(value)
+            Double.Parse(value)
         Catch ex As Exception
             ret = False
         End Try
@@ -2249,13 +2249,13 @@ ERR_HANDLE:
                             '数字描画センタリングのため対応
                             If xKoma.Length = 1 Then
                                 ' Labels are centred under the tick at about 3 px per character.
-                                g.DrawString(xKoma.ToString, font, Brushes.Black, hXLyousin - 4, ImgH - mgnb + 7)
+                                g.DrawString(xKoma, font, Brushes.Black, hXLyousin - 4, ImgH - mgnb + 7)
                             ElseIf xKoma.Length = 2 Then
-                                g.DrawString(xKoma.ToString, font, Brushes.Black, hXLyousin - 7, ImgH - mgnb + 7)
+                                g.DrawString(xKoma, font, Brushes.Black, hXLyousin - 7, ImgH - mgnb + 7)
                             ElseIf xKoma.Length = 3 Then
-                                g.DrawString(xKoma.ToString, font, Brushes.Black, hXLyousin - 10, ImgH - mgnb + 7)
+                                g.DrawString(xKoma, font, Brushes.Black, hXLyousin - 10, ImgH - mgnb + 7)
                             Else
-                                g.DrawString(xKoma.ToString, font, Brushes.Black, hXLyousin - 13, ImgH - mgnb + 7)
+                                g.DrawString(xKoma, font, Brushes.Black, hXLyousin - 13, ImgH - mgnb + 7)
                             End If
 
                             Using xPen As System.Drawing.Pen = New Pen(Color.Black, 1)
@@ -2600,19 +2600,19 @@ ERR_HANDLE:
 
                                         '数字描画センタリングのため対応
                                         If xKoma.Length = 3 Then
-                                            g.DrawString(xKoma.ToString, font, Brushes.Black, px1 - 9, ImgHOY - mgnB + 7)
+                                            g.DrawString(xKoma, font, Brushes.Black, px1 - 9, ImgHOY - mgnB + 7)
 
                                         ElseIf xKoma.Length = 4 Then
-                                            g.DrawString(xKoma.ToString, font, Brushes.Black, px1 - 13, ImgHOY - mgnB + 7)
+                                            g.DrawString(xKoma, font, Brushes.Black, px1 - 13, ImgHOY - mgnB + 7)
 
                                         ElseIf xKoma.Length = 5 Then
-                                            g.DrawString(xKoma.ToString, font, Brushes.Black, px1 - 17, ImgHOY - mgnB + 7)
+                                            g.DrawString(xKoma, font, Brushes.Black, px1 - 17, ImgHOY - mgnB + 7)
 
                                         ElseIf xKoma.Length = 6 Then
-                                            g.DrawString(xKoma.ToString, font, Brushes.Black, px1 - 21, ImgHOY - mgnB + 7)
+                                            g.DrawString(xKoma, font, Brushes.Black, px1 - 21, ImgHOY - mgnB + 7)
 
                                         ElseIf xKoma.Length = 7 Then
-                                            g.DrawString(xKoma.ToString, font, Brushes.Black, px1 - 25, ImgHOY - mgnB + 7)
+                                            g.DrawString(xKoma, font, Brushes.Black, px1 - 25, ImgHOY - mgnB + 7)
 
                                         End If
 
