@@ -29,7 +29,6 @@ Public Class Form4
         'csvデータを読み込み、DBのレコードが存在しない場合は挿入、存在する場合はアップデートクエリをcmdに格納
         Dim dtb As DataTable
         Dim i As Integer, j As Integer
-        Dim tmpError As Integer
         Dim KyoriFrom As String = ""
         Dim KyoriTo As String = ""
         Dim KyoriHyoFrom As String = ""
@@ -207,7 +206,7 @@ Public Class Form4
                                     ''コマンドを作成
                                     Using cmd As New NpgsqlCommand(query.ToString, conn)
                                         cmd.Parameters.AddWithValue("@kyori_name", JKisoDat(j).mark_name)
-                                        tmpError = cmd.ExecuteNonQuery()
+                                        cmd.ExecuteNonQuery()
                                     End Using
 
                                 Else
@@ -256,13 +255,13 @@ Public Class Form4
                                     query.Append(KyoriHyoTo)
                                     query.Append(";")
 
-                                    Dim ksnName As String = getSuikeiName(JKisoDat(j).id)
+                                    Dim skName As String = getSuikeiName(JKisoDat(j).id)
                                     Dim kasenName As String = getKasenName(JKisoDat(j).id)
                                     InfoSb = New StringBuilder()
                                     InfoSb.Append(" データ種別： 縦断データ(基礎)")
                                     InfoSb.Append(vbCrLf)
                                     InfoSb.Append(" 水系名： ")
-                                    InfoSb.Append(ksnName)
+                                    InfoSb.Append(skName)
                                     InfoSb.Append(vbCrLf)
                                     InfoSb.Append(" 河川名： ")
                                     InfoSb.Append(kasenName)
@@ -325,7 +324,7 @@ Public Class Form4
                                         'コマンドを作成
                                         Using cmd As New NpgsqlCommand(query.ToString, conn)
                                             cmd.Parameters.AddWithValue("@kyori_name", JKisoDat(j).mark_name)
-                                            tmpError = cmd.ExecuteNonQuery()
+                                            cmd.ExecuteNonQuery()
                                         End Using
                                     End If
 
@@ -454,7 +453,7 @@ Public Class Form4
                                     Using cmd As New NpgsqlCommand(query.ToString, conn)
                                         cmd.Parameters.AddWithValue("@kyori_name", JKozoDat(j).mark_name)
                                         cmd.Parameters.AddWithValue("@kozo_name", JKozoDat(j).name)
-                                        tmpError = cmd.ExecuteNonQuery()
+                                        cmd.ExecuteNonQuery()
                                     End Using
 
                                 Else 'アップデート
@@ -489,13 +488,13 @@ Public Class Form4
                                     query.Append(KyoriHyoTo)
                                     query.Append(";")
 
-                                    Dim ksnName As String = getSuikeiName(JKozoDat(j).id)
+                                    Dim skName As String = getSuikeiName(JKozoDat(j).id)
                                     Dim kasenName As String = getKasenName(JKozoDat(j).id)
                                     InfoSb = New StringBuilder()
                                     InfoSb.Append(" データ種別： 縦断データ(構造物)")
                                     InfoSb.Append(vbCrLf)
                                     InfoSb.Append(" 水系名： ")
-                                    InfoSb.Append(ksnName)
+                                    InfoSb.Append(skName)
                                     InfoSb.Append(vbCrLf)
                                     InfoSb.Append(" 河川名： ")
                                     InfoSb.Append(kasenName)
@@ -551,7 +550,7 @@ Public Class Form4
                                         Using cmd As New NpgsqlCommand(query.ToString, conn)
                                             cmd.Parameters.AddWithValue("@kyori_name", JKozoDat(j).mark_name)
                                             cmd.Parameters.AddWithValue("@kozo_name", JKozoDat(j).name)
-                                            tmpError = cmd.ExecuteNonQuery()
+                                            cmd.ExecuteNonQuery()
                                         End Using
                                     End If
 
@@ -750,7 +749,7 @@ Public Class Form4
                                     If OudanDat.flag = "1" Then
                                         cmd.Parameters.AddWithValue("@kozo_name", OudanDat.name)
                                     End If
-                                    tmpError = cmd.ExecuteNonQuery()
+                                    cmd.ExecuteNonQuery()
                                 End Using
 
                             Else
@@ -880,13 +879,13 @@ Public Class Form4
                                 query.Append(KyoriHyoTo)
                                 query.Append(";")
 
-                                Dim ksnName As String = getSuikeiName(OudanDat.id)
+                                Dim skName As String = getSuikeiName(OudanDat.id)
                                 Dim kasenName As String = getKasenName(OudanDat.id)
                                 InfoSb = New StringBuilder()
                                 InfoSb.Append(" データ種別： 横断データ")
                                 InfoSb.Append(vbCrLf)
                                 InfoSb.Append(" 水系名： ")
-                                InfoSb.Append(ksnName)
+                                InfoSb.Append(skName)
                                 InfoSb.Append(vbCrLf)
                                 InfoSb.Append(" 河川名： ")
                                 InfoSb.Append(kasenName)
@@ -958,7 +957,7 @@ Public Class Form4
                                         If OudanDat.flag = "1" Then
                                             cmd.Parameters.AddWithValue("@kozo_name", OudanDat.name)
                                         End If
-                                        tmpError = cmd.ExecuteNonQuery()
+                                        cmd.ExecuteNonQuery()
                                     End Using
                                 End If
 
@@ -985,7 +984,7 @@ Public Class Form4
                         ' The rollback discards every insert and update from this run. query still
                         ' holds the last SQL text that was built, and the message shows it.
                         tran.Rollback()
-                        MsgBox(ex.Message.ToString & vbCrLf & query.ToString, MsgBoxStyle.Information, "エラー")
+                        MsgBox(ex.Message & vbCrLf & query.ToString, MsgBoxStyle.Information, "エラー")
                     End Try
                 End Using
             End Using
@@ -995,9 +994,9 @@ Public Class Form4
             ' This handler is reached only by failures outside the inner Try, such as opening the
             ' connection or starting the transaction. The inner Catch takes every exception raised
             ' while loading.
-            MsgBox(ex.Message.ToString, MsgBoxStyle.Information, "Pgsqlエラー")
+            MsgBox(ex.Message, MsgBoxStyle.Information, "Pgsqlエラー")
         Catch ex As Exception
-            MsgBox(ex.Message.ToString & vbCrLf & query.ToString, MsgBoxStyle.Information, "エラー")
+            MsgBox(ex.Message & vbCrLf & query.ToString, MsgBoxStyle.Information, "エラー")
 
         End Try
 
@@ -1097,7 +1096,7 @@ Public Class Form4
         Dim kubun As String '左右区分キー
 
         ' Receives the bunpa found by the marker search. Structure rows do not store it.
-        Dim KubunFromCsv As String = "" '区分取得
+        Dim bunpa As String = ""
         JKozoNum = 0
 
         'csvファイルを読み込む
@@ -1139,7 +1138,7 @@ Public Class Form4
                 JKozoDat(JKozoNum).sokuryo_date = array(offset + 4).Trim
 
                 '距離標名から距離標を検索
-                getMarkName(JKozoDat(JKozoNum).id, JKozoDat(JKozoNum).mark, JKozoDat(JKozoNum).mark_name, KubunFromCsv, 1)
+                getMarkName(JKozoDat(JKozoNum).id, JKozoDat(JKozoNum).mark, JKozoDat(JKozoNum).mark_name, bunpa, 1)
 
                 '測量年の長さが8桁になるまで末尾に「99」を加える
                 Do While JKozoDat(JKozoNum).sokuryo_date.Length < 8 And JKozoDat(JKozoNum).sokuryo_date <> "null"
@@ -1164,7 +1163,7 @@ Public Class Form4
 
         Dim i As Integer
 
-        Dim kubunFromCsv As String = ""
+        Dim bunpa As String = ""
         JKisoNum = 0
 
         'csvファイルを読み込む
@@ -1209,7 +1208,7 @@ Public Class Form4
                 JKisoDat(JKisoNum).sokuryo_date = array(8).Trim
 
                 '距離標名から距離標を検索
-                getMarkName(JKisoDat(JKisoNum).id, JKisoDat(JKisoNum).mark, JKisoDat(JKisoNum).mark_name, kubunFromCsv, 1)
+                getMarkName(JKisoDat(JKisoNum).id, JKisoDat(JKisoNum).mark, JKisoDat(JKisoNum).mark_name, bunpa, 1)
 
                 '測量年の長さが8桁になるまで末尾に「99」を加える
                 Do While JKisoDat(JKisoNum).sokuryo_date.Length < 8 And JKisoDat(JKisoNum).sokuryo_date <> "null"
@@ -1430,7 +1429,7 @@ Public Class Form4
         Dim stsTo As String
 
         Dim sql As New StringBuilder
-        Dim SqlStr As String
+        Dim connStr As String
         Dim hosei As Double
         Dim Connection As New Npgsql.NpgsqlConnection
         Dim DataSet As DataSet
@@ -1438,7 +1437,7 @@ Public Class Form4
         Dim Row As DataRow
         Dim dist_idx As Integer
 
-        SqlStr = "Server=" & DBSERVER & ";Port=" & DBPORT & _
+        connStr = "Server=" & DBSERVER & ";Port=" & DBPORT & _
                  ";User Id=" & DBID & ";Password=" & DBPASS & ";Database=" & _
                  DBNAME & ";Encoding=" & DBENC
 
@@ -1449,7 +1448,7 @@ Public Class Form4
 
         Try
             'Npgsql接続
-            Connection.ConnectionString = SqlStr
+            Connection.ConnectionString = connStr
 
             ' Reset per call so the hit count and the multiple-hit checks reflect only this
             ' search.
@@ -1603,10 +1602,10 @@ Public Class Form4
                 End Try
             End Using
         Catch ex As NpgsqlException
-            MsgBox(ex.Message.ToString & vbCrLf & sql.ToString, MsgBoxStyle.Information, "Pgsqlエラー")
+            MsgBox(ex.Message & vbCrLf & sql.ToString, MsgBoxStyle.Information, "Pgsqlエラー")
             Throw
         Catch ex As Exception
-            MsgBox(ex.Message.ToString & vbCrLf & sql.ToString, MsgBoxStyle.Information, "エラー")
+            MsgBox(ex.Message & vbCrLf & sql.ToString, MsgBoxStyle.Information, "エラー")
             Throw
         Finally
             ' The connection is disposed on every path, including when opening it failed.
