@@ -56,7 +56,7 @@ Public Class RuikaClass
     Public Function getHoseiValue(ByVal officeID As Integer, ByVal ksnID As String) As Double
         Dim selDataRows() As DataRow
 
-        selDataRows = _HoseiTB.Select("事務所コード=" & officeID.ToString & " AND 河川コード='" & ksnID.ToString & "'")
+        selDataRows = _HoseiTB.Select("事務所コード=" & officeID.ToString & " AND 河川コード='" & ksnID & "'")
 
         If selDataRows.Length > 0 Then
             getHoseiValue = CType(selDataRows(0)(2), Double)
