@@ -1593,8 +1593,6 @@ Public Class Form4
                     ' A kyorihyo row with no bunpa is listed as "空欄です"; the SQL writes it as NULL.
                     If bunpa = "空欄です" Then bunpa = "null"
 
-                Catch ex As Exception
-                    Throw
                 Finally
                     'ロールバックする
                     tran.Rollback()
